@@ -221,7 +221,7 @@ Public Class CRemoteLoader
     Public Function InvokeWS(ByVal iHwnd As Integer, ByVal sID As String, ByVal oSessionContext As Object, Optional ByVal oRec As Object = Nothing, Optional ByVal sMenuTag As String = "") As Object Implements IWSEProxy.InvokeWS
 
         ' sMenuTag moves to the second argument of the extension's InvokeWS.
-        getWSE(sID).InvokeWS(iHwnd, sMenuTag, oSessionContext, oRec)
+        Return getWSE(sID).InvokeWS(iHwnd, sMenuTag, oSessionContext, oRec)
 
     End Function
 

@@ -144,7 +144,7 @@ End Function
 ''' <param name="sID">The PRODUCT_ID GUID of the WSE.</param>
 ''' <param name="oRec">A standard RecID object for linkage to business object, if needed.</param>
 Public Function InvokeWS(ByVal iHwnd As Integer, ByVal sID As String, ByVal oSessionContext As Object, Optional ByVal oRec As Object = Nothing, Optional ByVal sMenuTag As String = "") As Object Implements IWSEProxy.InvokeWS
-    moRemoteLoaderProxy.InvokeWS(iHwnd, sID, oSessionContext, oRec, sMenuTag)
+    Return moRemoteLoaderProxy.InvokeWS(iHwnd, sID, oSessionContext, oRec, sMenuTag)
 End Function
 
 ''' <summary>

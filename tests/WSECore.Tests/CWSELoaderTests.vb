@@ -86,6 +86,14 @@ Public Class CWSELoaderTests
     End Sub
 
     <Fact>
+    Public Sub InvokeWSHandsBackTheExtensionsAnswer()
+        Dim loLoader As CWSELoader = loaded()
+        Assert.Equal(True, loLoader.InvokeWS(0, SAMPLE_ID, "session", Nothing, "SAMPLE_HELLO"))
+        Assert.Equal(False, loLoader.InvokeWS(0, SAMPLE_ID, "session", Nothing, "OTHER"))
+        loLoader.unloadAssemblies()
+    End Sub
+
+    <Fact>
     Public Sub AnUnknownIDThrowsArgumentException()
         Dim loLoader As CWSELoader = loaded()
         Assert.Throws(Of ArgumentException)(Function() loLoader.Name("{00000000-0000-0000-0000-000000000000}"))
