@@ -210,6 +210,8 @@ Private Sub initRemoteLoader()
         moRemoteLoader.init(msWSEFolder)
 
     Catch ex As Exception
+        ' The loaded flag is still False, so unloadAssemblies would skip this domain.
+        AppDomain.Unload(moAppDomain)
         Throw ex
     End Try
 

@@ -37,6 +37,14 @@ Public Class CWSELoaderTests
         Assert.Equal("", loLoader.ID(0))
         Assert.Equal("", loLoader.ID(2))
         loLoader.unloadAssemblies()
+
+        ' A DLL that fails to load stops init, and the domain made for it is unloaded.
+        Dim sFolder As String = copyFolder()
+        File.WriteAllText(Path.Combine(sFolder, "Eltelix.WSEBroken.dll"), "not an assembly")
+        Dim loBroken As New CWSELoader
+        Assert.Throws(Of BadImageFormatException)(Sub() loBroken.init(sFolder))
+        Dim loDomain As AppDomain = CType(GetType(CWSELoader).GetField("moAppDomain", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(loBroken), AppDomain)
+        Assert.Throws(Of AppDomainUnloadedException)(Function() loDomain.FriendlyName)
     End Sub
 
     <Fact>
