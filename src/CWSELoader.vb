@@ -246,9 +246,13 @@ Public Sub unloadAssemblies() Implements IWSEProxy.unloadAssemblies
     If Not moAppDomain Is Nothing Then
         Try
             ' Extensions are told to close down while their domain still exists. Unload then
-            ' aborts whatever threads remain in it and releases the files it loaded.
-            moRemoteLoaderProxy.unloadAssemblies()
-            AppDomain.Unload(moAppDomain)
+            ' aborts whatever threads remain in it and releases the files it loaded, also when a
+            ' closeDown throws.
+            Try
+                moRemoteLoaderProxy.unloadAssemblies()
+            Finally
+                AppDomain.Unload(moAppDomain)
+            End Try
             moAppDomain = Nothing
             moRemoteLoader = Nothing
             moRemoteLoaderProxy = Nothing
