@@ -71,12 +71,12 @@ Public Class CRemoteLoader
 
                     For Each lotp In lomodule.GetTypes
 
-                        For Each warrChildType As Type In lotp.GetInterfaces()
+                        For Each loInterface As Type In lotp.GetInterfaces()
 
                             ' Type identity applies: an extension matches only if it was built
                             ' against the WSECore assembly loaded in this domain. One assembly may
                             ' hold several extension types, each stored with the same file path.
-                            If warrChildType Is GetType(IBBWebServiceExtension) Then
+                            If loInterface Is GetType(IBBWebServiceExtension) Then
 
                                 Try
 
