@@ -49,7 +49,6 @@ Public Class CRemoteLoader
     ''' </summary>
     Private Sub populateInstalledServices()
 
-        Dim i As Integer
         Dim loWSE As IBBWebServiceExtension
 
         ' Only the top level of the folder is searched, for names matching this pattern.
