@@ -179,7 +179,6 @@ Private Sub initRemoteLoader()
     moAppListen = AppDomain.CurrentDomain
 
     Dim loAppSetup As New AppDomainSetup
-    loAppSetup = New AppDomainSetup()
 
     If mbCOMClient Then
         ' COM clients get a base folder derived from the WSE folder, with the WSE folder as
@@ -219,7 +218,7 @@ Private Sub initRemoteLoader()
     ' run first, and after unloadAssemblies those calls fail until loadAssemblies runs.
     If Not moRemoteLoader Is Nothing Then
 
-        moRemoteLoaderProxy = CType(moRemoteLoader, IWSEProxy)
+        moRemoteLoaderProxy = moRemoteLoader
 
     End If
     mbLoadedState = True
